@@ -147,8 +147,8 @@ Partial Public Class DataEncrypter_Form
             InitPointDensity += 1
         End While
 
-        If ImgDimemsion < 255 Then
-            ImgDimemsion = 255
+        If ImgDimemsion < 256 Then
+            ImgDimemsion = 256
         End If
 
         AddLog("Allocating memory...")
@@ -203,7 +203,7 @@ Partial Public Class DataEncrypter_Form
         distZ = GetDistanceBetweenPoints(DataPoints(1).drawPoint, DataPoints(2).drawPoint) 'distance between green point and blue point.
         ModPosVal = FileDataEndPoint 'use position from end of file data as the start to skew the initial points.
 
-        If ModPosVal > FileReadSize Then
+        If ModPosVal >= FileReadSize Then
             ModPosVal = CInt(FileReadSize - 1)
         End If
 
@@ -633,7 +633,7 @@ exit_enc:
 
         FilePointDensity = ModPosVal
 
-        If FilePointDensity > TotalFileBytes Then
+        If FilePointDensity >= TotalFileBytes Then
             FilePointDensity = CInt(TotalFileBytes - 1)
         End If
 
