@@ -569,21 +569,14 @@ exit_enc:
             GoTo exit_dec
         End If
 
-        For j = (ImgDimemsion - 1) To 1 Step -1 'Find the last line of drawn points
+        For j = (ImgDimemsion - 1) To 0 Step -1 'Find the last line of drawn points
 
-            If (System.Drawing.ColorTranslator.ToWin32(newImg.GetPixel((ImgDimemsion - 1), j)) <> RGB(255, 255, 255)) Then
-                If j < (ImgDimemsion - 1) Then
-                    j = j + 1
+            For i = (ImgDimemsion - 1) To 0 Step -1
+                If (Array.IndexOf(AllPoints, New System.Drawing.Point(i, j)) < 0 AndAlso System.Drawing.ColorTranslator.ToWin32(newImg.GetPixel(i, j)) <> RGB(255, 255, 255)) Then 'when the last drawn data point (not a key point) is hit, pxl pos found
                     Exit For
                 End If
-            End If
-        Next
-
-
-        For i = (ImgDimemsion - 1) To 1 Step -1
-            If (System.Drawing.ColorTranslator.ToWin32(newImg.GetPixel(i, j)) <> RGB(255, 255, 255)) Then 'when the last line of drawn points are hit, pxl pos found
-                Exit For
-            End If
+            Next
+            If i >= 0 Then Exit For
         Next
 
         FileDataEndPoint = (((ImgDimemsion) * (j + 1)) - (ImgDimemsion - i))
