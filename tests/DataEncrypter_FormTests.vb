@@ -11,6 +11,8 @@ Public Class DataEncrypter_FormTests
 
     Public Sub New()
         Directory.CreateDirectory(Folder)
+        'Mono's Open dialog starts in the Desktop folder, and once a Save dialog has been used it refuses a typed path while that folder is missing
+        Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
         Window.Show()
         Answerer.Start()
     End Sub
@@ -23,7 +25,6 @@ Public Class DataEncrypter_FormTests
 
     'Clicks OK on each message box, keeping its text; a file dialog gets a tick to show, then its queued path, then Return until it closes.
     Private Sub Answerer_Tick(sender As Object, e As EventArgs) Handles Answerer.Tick
-        If Window.IsDisposed Then Return 'a finished test's timer
         For Each open As Form In Application.OpenForms
             If Not open.Visible Then Continue For
             If open.GetType().Name = "MessageBoxForm" AndAlso open IsNot Handled Then
@@ -128,6 +129,18 @@ Public Class DataEncrypter_FormTests
         Typed.Enqueue(file)
         Click("Button1")
         Assert.Equal(file, Find("TextBox1").Text)
+    End Sub
+
+    <Fact>
+    Public Sub BrowseToDecrypt_PutsTheChosenPathInEncryptedBmpFileAndShowsTheImage()
+        Dim file = Path.Combine(Folder, "square.bmp")
+        Using image As New Drawing.Bitmap(300, 300)
+            image.Save(file, Drawing.Imaging.ImageFormat.Bmp)
+        End Using
+        Typed.Enqueue(file)
+        Click("Button3")
+        Assert.Equal(file, Find("TextBox3").Text)
+        Assert.Equal(300, CType(Find("PictureBox1"), PictureBox).Image.Width)
     End Sub
 
     <Fact>
