@@ -133,7 +133,7 @@ Partial Public Class DataEncrypter_Form
         If (FileReadSize / 3) <> ImgDimCount Then
             ImgDimCount = ImgDimCount + 1
         End If
-        ImgDimCount += 3 'Add a few to represents positions with data.
+        ImgDimCount += 4 'Add a few to represents positions with data, and one for the point that ends it.
 
         ReDim DataPoints(ImgDimCount - 1)
 

@@ -211,6 +211,7 @@ Public Class DataEncrypter_FormTests
         AssertRoundTrips(2191, "p91003") 'a key point distance over 255
         AssertRoundTrips(97, "key1") 'a start position equal to the file size
         AssertRoundTrips(300000, "plain")
+        AssertRoundTrips(196599, "plain") 'no pixel left in the 256 x 256 image for the point that ends the data
     End Sub
 
     <Fact>
