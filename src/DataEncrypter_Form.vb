@@ -98,7 +98,7 @@ Partial Public Class DataEncrypter_Form
 
                 If FileReadSize <> FileStr.Length Then
                     FileStr.Close()
-                    MsgBox("Could not read entire file. Please try again." & Chr(13) & Chr(10) & "Missing " & (FileStr.Length - FileReadSize).ToString & " bytes from file.")
+                    MsgBox("Could not read entire file. Please try again." & Chr(13) & Chr(10) & "Missing " & (FileBytes.Length - FileReadSize).ToString & " bytes from file.")
                     GoTo exit_enc
                 End If
 
@@ -740,11 +740,11 @@ exit_enc:
                     System.IO.File.Delete(strFileName)
                 End If
 
-                Dim newFI As System.IO.FileStream = System.IO.File.OpenWrite(strFileName)
+                Using newFI As System.IO.FileStream = System.IO.File.OpenWrite(strFileName)
 
-                newFI.Write(FileBytes, 0, CInt(TotalFileBytes))
+                    newFI.Write(FileBytes, 0, CInt(TotalFileBytes))
 
-                newFI.Close()
+                End Using
 
             Catch ec As Exception
                 MsgBox("Could not save file. The following error occured: " & ec.Message)
@@ -831,7 +831,7 @@ exit_dec:
 
     Private Sub AddLog(ByVal MessageText As String)
 
-        MessageText = CStr(Now.ToString("MM/dd/tt HH:mm")) & ": " & MessageText
+        MessageText = CStr(Now.ToString("MM/dd/yyyy HH:mm")) & ": " & MessageText
         If TextBox5.TextLength > 0 Then
             TextBox5.AppendText(Chr(13) & Chr(10))
         End If
