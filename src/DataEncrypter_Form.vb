@@ -51,16 +51,16 @@ Partial Public Class DataEncrypter_Form
 
         Dim AllPoints(2) As System.Drawing.Point
         Dim TextEncoder As New System.Text.UTF7Encoding
-        Dim i, InitPointDensity As Integer
-        Dim DataPosModSize, FileDataEndPoint As Integer
-        Dim ImgDimemsion As Integer, ImgDimCount As Long
-        Dim distX, distZ, ModPosVal As Integer
-        Dim percnt, percntInc As Integer
+        Dim i, ExtraPoints As Integer
+        Dim BytesDone, distRedBlue As Integer
+        Dim ImgDimension As Integer, ImgDimCount As Long
+        Dim distRedGreen, distGreenBlue, StartBytePos As Integer
+        Dim percnt, PointIndex As Integer
         Dim CryptKey() As Byte
         Dim FileBytes() As Byte, FileReadSize As Long
 
         Dim MD5Enc As New System.Security.Cryptography.MD5CryptoServiceProvider
-        Dim newStr As Double
+        Dim SideLength As Double
         Dim FileStr As System.IO.FileStream
 
         Dim newPoint As System.Drawing.Point
@@ -128,7 +128,7 @@ Partial Public Class DataEncrypter_Form
         '*******************
         'Complex Math Area
 
-        'ImgDimemsion represents the ImgDimemsionXImgDimemsion pixels the image will be
+        'ImgDimension represents the ImgDimensionXImgDimension pixels the image will be
         ImgDimCount = CInt(FileReadSize / 3) 'ImgDimCount represents bytes in file, every pixle represents 3 bytes, one for R, G, and B. 
         If (FileReadSize / 3) <> ImgDimCount Then
             ImgDimCount = ImgDimCount + 1
@@ -137,29 +137,29 @@ Partial Public Class DataEncrypter_Form
 
         ReDim DataPoints(ImgDimCount - 1)
 
-        newStr = Math.Sqrt(ImgDimCount) 'This program was designed to allow data to be encrypted in a perfect square.
+        SideLength = Math.Sqrt(ImgDimCount) 'This program was designed to allow data to be encrypted in a perfect square.
 
-        InitPointDensity = 1
-        ImgDimemsion = CInt(newStr)
-        While newStr <> ImgDimemsion
-            newStr = Math.Sqrt(ImgDimCount + InitPointDensity)
-            ImgDimemsion = CInt(newStr)
-            InitPointDensity += 1
+        ExtraPoints = 1
+        ImgDimension = CInt(SideLength)
+        While SideLength <> ImgDimension
+            SideLength = Math.Sqrt(ImgDimCount + ExtraPoints)
+            ImgDimension = CInt(SideLength)
+            ExtraPoints += 1
         End While
 
-        If ImgDimemsion < 256 Then
-            ImgDimemsion = 256
+        If ImgDimension < 256 Then
+            ImgDimension = 256
         End If
 
         AddLog("Allocating memory...")
 
-        newImg = New System.Drawing.Bitmap(ImgDimemsion, ImgDimemsion)
+        newImg = New System.Drawing.Bitmap(ImgDimension, ImgDimension)
 
         AddLog("Done.")
         AddLog("Initializing Image...")
 
-        For ypnt = 0 To (ImgDimemsion - 1)
-            For xpnt = 0 To (ImgDimemsion - 1)
+        For ypnt = 0 To (ImgDimension - 1)
+            For xpnt = 0 To (ImgDimension - 1)
                 newImg.SetPixel(xpnt, ypnt, System.Drawing.ColorTranslator.FromWin32(RGB(255, 255, 255)))
             Next
         Next
@@ -177,7 +177,7 @@ Partial Public Class DataEncrypter_Form
         DataPoints(0).B = CryptKey(4)
 
         newPoint = New System.Drawing.Point(CryptKey(5), CryptKey(6))
-        newPoint = GetNextPoint(newPoint, AllPoints, ImgDimemsion, ImgDimemsion)
+        newPoint = GetNextPoint(newPoint, AllPoints, ImgDimension, ImgDimension)
         AllPoints(1) = newPoint
 
         DataPoints(1).drawPoint = newPoint
@@ -186,7 +186,7 @@ Partial Public Class DataEncrypter_Form
         DataPoints(1).B = CryptKey(9)
 
         newPoint = New System.Drawing.Point(CryptKey(10), CryptKey(11))
-        newPoint = GetNextPoint(newPoint, AllPoints, ImgDimemsion, ImgDimemsion)
+        newPoint = GetNextPoint(newPoint, AllPoints, ImgDimension, ImgDimension)
         AllPoints(2) = newPoint
 
         DataPoints(2).drawPoint = newPoint
@@ -198,95 +198,95 @@ Partial Public Class DataEncrypter_Form
 
         AddLog("Generating Encryption keys...")
 
-        distX = GetDistanceBetweenPoints(DataPoints(0).drawPoint, DataPoints(1).drawPoint) 'distance between red point and green point. 
-        FileDataEndPoint = GetDistanceBetweenPoints(DataPoints(0).drawPoint, DataPoints(2).drawPoint) 'distance between red point and blue point. 
-        distZ = GetDistanceBetweenPoints(DataPoints(1).drawPoint, DataPoints(2).drawPoint) 'distance between green point and blue point.
-        ModPosVal = FileDataEndPoint 'use position from end of file data as the start to skew the initial points.
+        distRedGreen = GetDistanceBetweenPoints(DataPoints(0).drawPoint, DataPoints(1).drawPoint) 'distance between red point and green point. 
+        distRedBlue = GetDistanceBetweenPoints(DataPoints(0).drawPoint, DataPoints(2).drawPoint) 'distance between red point and blue point. 
+        distGreenBlue = GetDistanceBetweenPoints(DataPoints(1).drawPoint, DataPoints(2).drawPoint) 'distance between green point and blue point.
+        StartBytePos = distRedBlue 'use position from end of file data as the start to skew the initial points.
 
-        If ModPosVal >= FileReadSize Then
-            ModPosVal = CInt(FileReadSize - 1)
+        If StartBytePos >= FileReadSize Then
+            StartBytePos = CInt(FileReadSize - 1)
         End If
 
 
-        DataPosModSize = 0
+        BytesDone = 0
         percnt = 10
-        percntInc = 3
+        PointIndex = 3
 
         newPoint = New System.Drawing.Point(0, 0)
 
-        Dim FileBytePos As Integer = ModPosVal
+        Dim FileBytePos As Integer = StartBytePos
 
         AddLog("Starting data plots...")
 
 
-        While DataPosModSize < FileReadSize
+        While BytesDone < FileReadSize
 
-            newPoint = GetNextPoint(newPoint, AllPoints, ImgDimemsion, ImgDimemsion)
+            newPoint = GetNextPoint(newPoint, AllPoints, ImgDimension, ImgDimension)
 
-            DataPoints(percntInc).drawPoint = newPoint
+            DataPoints(PointIndex).drawPoint = newPoint
 
             'Begin skewing data by using the computed distances only after the second time a point is found out of an array of 3. 
-            DataPoints(percntInc).R = SkewValue(FileBytes(FileBytePos), CByte(distX))
-            DataPosModSize += 1
+            DataPoints(PointIndex).R = SkewValue(FileBytes(FileBytePos), CByte(distRedGreen))
+            BytesDone += 1
             FileBytePos += 1
 
             If FileBytePos >= FileReadSize Then
                 FileBytePos = 0
             End If
 
-            If DataPosModSize < FileReadSize Then
-                DataPoints(percntInc).G = SkewValue(FileBytes(FileBytePos), CByte(FileDataEndPoint))
-                DataPosModSize += 1
+            If BytesDone < FileReadSize Then
+                DataPoints(PointIndex).G = SkewValue(FileBytes(FileBytePos), CByte(distRedBlue))
+                BytesDone += 1
                 FileBytePos += 1
 
                 If FileBytePos >= FileReadSize Then
                     FileBytePos = 0
                 End If
             Else
-                If DataPosModSize = FileReadSize Then 'Load mod point.
-                    DataPoints(percntInc).G = fileModPnt
-                    DataPosModSize += 1
+                If BytesDone = FileReadSize Then 'Load mod point.
+                    DataPoints(PointIndex).G = fileModPnt
+                    BytesDone += 1
                 Else
-                    DataPoints(percntInc).G = 255
+                    DataPoints(PointIndex).G = 255
                 End If
             End If
 
-            If DataPosModSize < FileReadSize Then
-                DataPoints(percntInc).B = SkewValue(FileBytes(FileBytePos), CByte(distZ))
-                DataPosModSize += 1
+            If BytesDone < FileReadSize Then
+                DataPoints(PointIndex).B = SkewValue(FileBytes(FileBytePos), CByte(distGreenBlue))
+                BytesDone += 1
                 FileBytePos += 1
 
                 If FileBytePos >= FileReadSize Then
                     FileBytePos = 0
                 End If
             Else
-                If DataPosModSize = FileReadSize Then
-                    DataPoints(percntInc).B = fileModPnt
-                    DataPosModSize += 1
+                If BytesDone = FileReadSize Then
+                    DataPoints(PointIndex).B = fileModPnt
+                    BytesDone += 1
                 Else
-                    DataPoints(percntInc).B = 255
+                    DataPoints(PointIndex).B = 255
                 End If
             End If
 
-            If (DataPosModSize > 0 And FileReadSize > 0) Then
-                If (((DataPosModSize / FileReadSize) * 100) >= percnt And percnt <= 100) Then
+            If (BytesDone > 0 And FileReadSize > 0) Then
+                If (((BytesDone / FileReadSize) * 100) >= percnt And percnt <= 100) Then
                     AddLog(percnt & "% Complete...")
                     percnt += 10
                 End If
             End If
 
 
-            percntInc += 1
+            PointIndex += 1
 
-            If percntInc >= ImgDimCount And DataPosModSize < FileReadSize Then
+            If PointIndex >= ImgDimCount And BytesDone < FileReadSize Then
                 MsgBox("Error: exceeded expected points count. Please try again")
                 GoTo exit_enc
             End If
 
 
-            If newPoint.X = (ImgDimemsion - 1) Then
+            If newPoint.X = (ImgDimension - 1) Then
                 newPoint.X = 0
-                If newPoint.Y = (ImgDimemsion - 1) Then
+                If newPoint.Y = (ImgDimension - 1) Then
                     MsgBox("Could not encrypt image properly - image size is too small. Please try again.")
                     GoTo exit_enc
                 End If
@@ -301,22 +301,22 @@ Partial Public Class DataEncrypter_Form
 
         AddLog("Done.")
 
-        If DataPosModSize = FileReadSize Then
-            ReDim Preserve DataPoints(0 To (percntInc))
-            DataPoints(percntInc).drawPoint = GetNextPoint(newPoint, AllPoints, ImgDimemsion, ImgDimemsion)
-            DataPoints(percntInc).R = fileModPnt
-            DataPoints(percntInc).G = 255
-            DataPoints(percntInc).B = 255
-            percntInc += 1
+        If BytesDone = FileReadSize Then
+            ReDim Preserve DataPoints(0 To (PointIndex))
+            DataPoints(PointIndex).drawPoint = GetNextPoint(newPoint, AllPoints, ImgDimension, ImgDimension)
+            DataPoints(PointIndex).R = fileModPnt
+            DataPoints(PointIndex).G = 255
+            DataPoints(PointIndex).B = 255
+            PointIndex += 1
         End If
 
         'Add points to image
         AddLog("Drawing points to image...")
-        For i = 0 To (percntInc - 1)
+        For i = 0 To (PointIndex - 1)
             newImg.SetPixel(DataPoints(i).drawPoint.X, DataPoints(i).drawPoint.Y, System.Drawing.ColorTranslator.FromWin32(RGB(CInt(DataPoints(i).R), CInt(DataPoints(i).G), CInt(DataPoints(i).B))))
 
-            If (i > 0 And percntInc > 0) Then
-                If ((CInt((i / percntInc) * 100)) >= percnt And percnt <= 100) Then
+            If (i > 0 And PointIndex > 0) Then
+                If ((CInt((i / PointIndex) * 100)) >= percnt And percnt <= 100) Then
                     AddLog(percnt & "% Complete...")
                     percnt += 10
                 End If
@@ -442,10 +442,10 @@ exit_enc:
 
         Dim AllPoints(2) As System.Drawing.Point
         Dim TextEncoder As New System.Text.UTF7Encoding
-        Dim i, j, FilePointDensity, ModPointDensity As Integer
-        Dim DataPosModSize As Integer
-        Dim ImgDimemsion As Integer
-        Dim distX, distY, ModPosVal As Integer
+        Dim i, j, StartBytePos, FileBytePos As Integer
+        Dim BytesDone As Integer
+        Dim ImgDimension As Integer
+        Dim distRedGreen, distGreenBlue, distRedBlue As Integer
         Dim percnt As Integer
         Dim CryptKey() As Byte
         Dim FileBytes() As Byte
@@ -464,12 +464,12 @@ exit_enc:
 
 
         Dim fileModPnt As Byte
-        Dim foundModPnt As Boolean
+        Dim ModPntInBlue As Boolean
 
         Dim pColor As System.Drawing.Color
         Dim pRGB As Img_RGB
 
-        Dim pointScanEnabled, bCheck, bSkip As Boolean
+        Dim ModPntInRed, ModPntInGreen, bSkip As Boolean
 
         Me.Cursor = Cursors.WaitCursor
 
@@ -500,9 +500,9 @@ exit_enc:
             GoTo exit_dec
         End If
 
-        ImgDimemsion = newImg.Size.Width
+        ImgDimension = newImg.Size.Width
 
-        If ImgDimemsion < 255 Or newImg.Size.Height <> ImgDimemsion Then
+        If ImgDimension < 255 Or newImg.Size.Height <> ImgDimension Then
             MsgBox("Error: This is not a valid encrypted bitmap. Invalid bitmap size.")
             GoTo exit_dec
         End If
@@ -532,13 +532,13 @@ exit_enc:
         DataPoints(0).drawPoint = newPoint
 
         newPoint = New System.Drawing.Point(CryptKey(5), CryptKey(6))
-        newPoint = GetNextPoint(newPoint, AllPoints, ImgDimemsion, ImgDimemsion)
+        newPoint = GetNextPoint(newPoint, AllPoints, ImgDimension, ImgDimension)
         AllPoints(1) = newPoint
 
         DataPoints(1).drawPoint = newPoint
 
         newPoint = New System.Drawing.Point(CryptKey(10), CryptKey(11))
-        newPoint = GetNextPoint(newPoint, AllPoints, ImgDimemsion, ImgDimemsion)
+        newPoint = GetNextPoint(newPoint, AllPoints, ImgDimension, ImgDimension)
         AllPoints(2) = newPoint
 
         DataPoints(2).drawPoint = newPoint
@@ -569,9 +569,9 @@ exit_enc:
             GoTo exit_dec
         End If
 
-        For j = (ImgDimemsion - 1) To 0 Step -1 'Find the last line of drawn points
+        For j = (ImgDimension - 1) To 0 Step -1 'Find the last line of drawn points
 
-            For i = (ImgDimemsion - 1) To 0 Step -1
+            For i = (ImgDimension - 1) To 0 Step -1
                 If (Array.IndexOf(AllPoints, New System.Drawing.Point(i, j)) < 0 AndAlso System.Drawing.ColorTranslator.ToWin32(newImg.GetPixel(i, j)) <> RGB(255, 255, 255)) Then 'when the last drawn data point (not a key point) is hit, pxl pos found
                     Exit For
                 End If
@@ -579,38 +579,38 @@ exit_enc:
             If i >= 0 Then Exit For
         Next
 
-        FileDataEndPoint = (((ImgDimemsion) * (j + 1)) - (ImgDimemsion - i))
+        FileDataEndPoint = (((ImgDimension) * (j + 1)) - (ImgDimension - i))
 
-        Dim XPnt As Integer = 0
-        Dim tmpmodval As Integer = 0
+        Dim KeyPointsBefore As Integer = 0
+        Dim UnusedBytes As Integer = 0
 
         For pnt_Tst As Integer = 0 To 2
             If (DataPoints(pnt_Tst).drawPoint.Y < j) Then
-                XPnt += 1
+                KeyPointsBefore += 1
             ElseIf (DataPoints(pnt_Tst).drawPoint.Y = j AndAlso DataPoints(pnt_Tst).drawPoint.X <= i) Then
-                XPnt += 1
+                KeyPointsBefore += 1
             End If
         Next
 
-        FileDataEndPoint = FileDataEndPoint - XPnt
+        FileDataEndPoint = FileDataEndPoint - KeyPointsBefore
 
         pColor = newImg.GetPixel(i, j)
         pRGB = ReverseRGB(System.Drawing.ColorTranslator.ToWin32(pColor))
-        pointScanEnabled = False
-        bCheck = False
-        foundModPnt = False
+        ModPntInRed = False
+        ModPntInGreen = False
+        ModPntInBlue = False
 
         If pRGB.B = fileModPnt Then
-            foundModPnt = True
-            tmpmodval = 1
+            ModPntInBlue = True
+            UnusedBytes = 1
             FileDataEndPoint = FileDataEndPoint + 1
         ElseIf pRGB.G = fileModPnt Then
-            bCheck = True
-            tmpmodval = 2
+            ModPntInGreen = True
+            UnusedBytes = 2
             FileDataEndPoint = FileDataEndPoint + 1
         ElseIf pRGB.R = fileModPnt Then
-            pointScanEnabled = True
-            tmpmodval = 0
+            ModPntInRed = True
+            UnusedBytes = 0
         Else
             MsgBox("Invalid Decrypt Password. Please try again.")
             GoTo exit_dec
@@ -618,23 +618,23 @@ exit_enc:
 
         AddLog("Password Valid.")
 
-        TotalFileBytes = ((FileDataEndPoint * 3) - tmpmodval)
+        TotalFileBytes = ((FileDataEndPoint * 3) - UnusedBytes)
 
-        distX = GetDistanceBetweenPoints(DataPoints(0).drawPoint, DataPoints(1).drawPoint) 'distance between red point and green point. 
-        ModPosVal = GetDistanceBetweenPoints(DataPoints(0).drawPoint, DataPoints(2).drawPoint) 'distance between red point and blue point. 
-        distY = GetDistanceBetweenPoints(DataPoints(1).drawPoint, DataPoints(2).drawPoint) 'distance between green point and blue point.
+        distRedGreen = GetDistanceBetweenPoints(DataPoints(0).drawPoint, DataPoints(1).drawPoint) 'distance between red point and green point. 
+        distRedBlue = GetDistanceBetweenPoints(DataPoints(0).drawPoint, DataPoints(2).drawPoint) 'distance between red point and blue point. 
+        distGreenBlue = GetDistanceBetweenPoints(DataPoints(1).drawPoint, DataPoints(2).drawPoint) 'distance between green point and blue point.
 
-        FilePointDensity = ModPosVal
+        StartBytePos = distRedBlue
 
-        If FilePointDensity >= TotalFileBytes Then
-            FilePointDensity = CInt(TotalFileBytes - 1)
+        If StartBytePos >= TotalFileBytes Then
+            StartBytePos = CInt(TotalFileBytes - 1)
         End If
 
         ReDim FileBytes((TotalFileBytes - 1))
 
-        DataPosModSize = 0
+        BytesDone = 0
 
-        ModPointDensity = FilePointDensity
+        FileBytePos = StartBytePos
 
         percnt = 10
 
@@ -642,20 +642,20 @@ exit_enc:
 
         AddLog("Decrypting Data...")
 
-        While DataPosModSize < TotalFileBytes
+        While BytesDone < TotalFileBytes
 
-            newPoint = GetNextPoint(newPoint, AllPoints, ImgDimemsion, ImgDimemsion)
+            newPoint = GetNextPoint(newPoint, AllPoints, ImgDimension, ImgDimension)
 
             If bSkip <> True Then
-                If newPoint.Y = j And newPoint.X = i And pointScanEnabled = True Then
+                If newPoint.Y = j And newPoint.X = i And ModPntInRed = True Then
                     bSkip = True
                 Else
 
-                    FileBytes(ModPointDensity) = RevSkewValue(CByte(ReverseRGB(System.Drawing.ColorTranslator.ToWin32(newImg.GetPixel(newPoint.X, newPoint.Y))).R), CByte(distX))
-                    DataPosModSize = DataPosModSize + 1
-                    ModPointDensity = ModPointDensity + 1
-                    If ModPointDensity >= TotalFileBytes Then
-                        ModPointDensity = 0
+                    FileBytes(FileBytePos) = RevSkewValue(CByte(ReverseRGB(System.Drawing.ColorTranslator.ToWin32(newImg.GetPixel(newPoint.X, newPoint.Y))).R), CByte(distRedGreen))
+                    BytesDone = BytesDone + 1
+                    FileBytePos = FileBytePos + 1
+                    If FileBytePos >= TotalFileBytes Then
+                        FileBytePos = 0
                     End If
 
                 End If
@@ -664,17 +664,17 @@ exit_enc:
 
 
             If bSkip <> True Then
-                If newPoint.Y = j And newPoint.X = i And bCheck = True Then
+                If newPoint.Y = j And newPoint.X = i And ModPntInGreen = True Then
                     bSkip = True
                 Else
 
 
-                    FileBytes(ModPointDensity) = RevSkewValue(CByte(ReverseRGB(System.Drawing.ColorTranslator.ToWin32(newImg.GetPixel(newPoint.X, newPoint.Y))).G), CByte(ModPosVal))
-                    DataPosModSize = DataPosModSize + 1
-                    ModPointDensity = ModPointDensity + 1
+                    FileBytes(FileBytePos) = RevSkewValue(CByte(ReverseRGB(System.Drawing.ColorTranslator.ToWin32(newImg.GetPixel(newPoint.X, newPoint.Y))).G), CByte(distRedBlue))
+                    BytesDone = BytesDone + 1
+                    FileBytePos = FileBytePos + 1
 
-                    If ModPointDensity >= TotalFileBytes Then
-                        ModPointDensity = 0
+                    If FileBytePos >= TotalFileBytes Then
+                        FileBytePos = 0
                     End If
 
                 End If
@@ -683,33 +683,33 @@ exit_enc:
 
             If bSkip <> True Then
 
-                If newPoint.Y = j And newPoint.X = i And foundModPnt = True Then
+                If newPoint.Y = j And newPoint.X = i And ModPntInBlue = True Then
                     bSkip = True
                 Else
 
 
-                    FileBytes(ModPointDensity) = RevSkewValue(CByte(ReverseRGB(System.Drawing.ColorTranslator.ToWin32(newImg.GetPixel(newPoint.X, newPoint.Y))).B), CByte(distY))
-                    DataPosModSize = DataPosModSize + 1
-                    ModPointDensity = ModPointDensity + 1
+                    FileBytes(FileBytePos) = RevSkewValue(CByte(ReverseRGB(System.Drawing.ColorTranslator.ToWin32(newImg.GetPixel(newPoint.X, newPoint.Y))).B), CByte(distGreenBlue))
+                    BytesDone = BytesDone + 1
+                    FileBytePos = FileBytePos + 1
 
-                    If ModPointDensity >= TotalFileBytes Then
-                        ModPointDensity = 0
+                    If FileBytePos >= TotalFileBytes Then
+                        FileBytePos = 0
                     End If
 
                 End If
 
             End If
 
-            If (DataPosModSize > 0 And TotalFileBytes > 0) Then
-                If (((DataPosModSize / TotalFileBytes) * 100) >= percnt And percnt <= 100) Then
+            If (BytesDone > 0 And TotalFileBytes > 0) Then
+                If (((BytesDone / TotalFileBytes) * 100) >= percnt And percnt <= 100) Then
                     AddLog(percnt & "% Complete...")
                     percnt = percnt + 10
                 End If
             End If
 
 
-            If newPoint.X = (ImgDimemsion - 1) Then
-                If newPoint.Y = (ImgDimemsion - 1) And DataPosModSize < TotalFileBytes Then
+            If newPoint.X = (ImgDimension - 1) Then
+                If newPoint.Y = (ImgDimension - 1) And BytesDone < TotalFileBytes Then
                     MsgBox("Reached end of image before reaching end of file. Bad encrypted image.")
                     GoTo exit_dec
                 End If
@@ -726,14 +726,14 @@ exit_enc:
 
         retDialog = System.Windows.Forms.DialogResult.OK
 
-        Dim newOpenDialog As New SaveFileDialog
+        Dim newSaveDialog As New SaveFileDialog
 
-        newOpenDialog.FileName = CStr(IIf(TextBox3.Text.ToLower.EndsWith(".bmp"), TextBox3.Text.Substring(0, (TextBox3.TextLength - 4)), TextBox3.Text))
-        newOpenDialog.Filter = "Any File (*.*)|*.*"
-        newOpenDialog.Title = "Save File as..."
+        newSaveDialog.FileName = CStr(IIf(TextBox3.Text.ToLower.EndsWith(".bmp"), TextBox3.Text.Substring(0, (TextBox3.TextLength - 4)), TextBox3.Text))
+        newSaveDialog.Filter = "Any File (*.*)|*.*"
+        newSaveDialog.Title = "Save File as..."
 
-        If newOpenDialog.ShowDialog(Me) = DialogResult.OK Then
-            strFileName = newOpenDialog.FileName
+        If newSaveDialog.ShowDialog(Me) = DialogResult.OK Then
+            strFileName = newSaveDialog.FileName
 
             Try
                 If System.IO.File.Exists(strFileName) Then
