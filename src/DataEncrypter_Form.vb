@@ -98,14 +98,14 @@ Partial Public Class DataEncrypter_Form
 
                 If FileReadSize <> FileStr.Length Then
                     FileStr.Close()
-                    MsgBox("Could not read entire file. Please try again." & Chr(13) & Chr(10) & "Missing " & (FileBytes.Length - FileReadSize).ToString & " bytes from file.")
+                    MsgBox("Could not read entire file. Please try again." & vbCrLf & "Missing " & (FileBytes.Length - FileReadSize).ToString & " bytes from file.")
                     GoTo exit_enc
                 End If
 
                 FileStr.Close()
             Catch ec As Exception
                 If Not FileStr Is Nothing Then FileStr.Close()
-                MsgBox("Could not open file for encrypting. The following error occured: " & Chr(13) & Chr(10) & ec.Message)
+                MsgBox("Could not open file for encrypting. The following error occured: " & vbCrLf & ec.Message)
                 GoTo exit_enc
             End Try
         Else
@@ -386,31 +386,19 @@ exit_enc:
 
     Private Function GetDistanceBetweenPoints(ByVal Point1 As Point, ByVal Point2 As Point) As Integer
 
-        Dim retInt As Integer
-
-        retInt = CInt(Math.Sqrt((Math.Pow((Point2.X - Point1.X), 2) + Math.Pow((Point2.Y - Point1.Y), 2))))
-
-        Return retInt
+        Return CInt(Math.Sqrt((Math.Pow((Point2.X - Point1.X), 2) + Math.Pow((Point2.Y - Point1.Y), 2))))
 
     End Function
 
     Private Function SkewValue(ByVal IntVal As Byte, ByVal SkewVal As Byte) As Byte
 
-        Dim ret As Byte
-
-        ret = IntVal Xor SkewVal
-
-        Return ret
+        Return IntVal Xor SkewVal
 
     End Function
 
     Private Function RevSkewValue(ByVal IntVal As Byte, ByVal SkewVal As Byte) As Byte
 
-        Dim ret As Byte
-
-        ret = IntVal Xor SkewVal
-
-        Return ret
+        Return IntVal Xor SkewVal
 
     End Function
 
@@ -432,7 +420,7 @@ exit_enc:
                 TmpImage.Dispose()
                 TmpImage = Nothing
             Catch ec As Exception
-                MsgBox("Could not load encrypted BMP image. The following error occured:" & Chr(13) & Chr(10) & ec.Message)
+                MsgBox("Could not load encrypted BMP image. The following error occured:" & vbCrLf & ec.Message)
             End Try
         End If
 
@@ -459,7 +447,6 @@ exit_enc:
 
         Dim FileDataEndPoint, TotalFileBytes As Long
         Dim newImg As System.Drawing.Bitmap
-        Dim retDialog As System.Windows.Forms.DialogResult
         Dim strFileName As String
 
 
@@ -492,7 +479,7 @@ exit_enc:
                 newImg = System.Drawing.Image.FromFile(TextBox3.Text)
                 AddLog("Opened.")
             Catch ec As Exception
-                MsgBox("Could not open file for decrypting. The following error occured: " & Chr(13) & Chr(10) & ec.Message)
+                MsgBox("Could not open file for decrypting. The following error occured: " & vbCrLf & ec.Message)
                 GoTo exit_dec
             End Try
         Else
@@ -724,8 +711,6 @@ exit_enc:
         AddLog("Done.")
         AddLog("Saving File...")
 
-        retDialog = System.Windows.Forms.DialogResult.OK
-
         Dim newSaveDialog As New SaveFileDialog
 
         newSaveDialog.FileName = CStr(IIf(TextBox3.Text.ToLower.EndsWith(".bmp"), TextBox3.Text.Substring(0, (TextBox3.TextLength - 4)), TextBox3.Text))
@@ -802,9 +787,9 @@ exit_dec:
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         Dim aboutStr As String
 
-        aboutStr = "Data Scrambler is FREEWARE" & Chr(13) & Chr(10)
-        aboutStr = aboutStr & "Version: " & AppVersion & Chr(13) & Chr(10) & Chr(13) & Chr(10)
-        aboutStr = aboutStr & "Copyright 2005 Sample Developer" & Chr(13) & Chr(10)
+        aboutStr = "Data Scrambler is FREEWARE" & vbCrLf
+        aboutStr = aboutStr & "Version: " & AppVersion & vbCrLf & vbCrLf
+        aboutStr = aboutStr & "Copyright 2005 Sample Developer" & vbCrLf
         aboutStr = aboutStr & "www.sampledeveloper.example"
 
         MsgBox(aboutStr, MsgBoxStyle.Information, "About Data Scrambler")
@@ -831,9 +816,9 @@ exit_dec:
 
     Private Sub AddLog(ByVal MessageText As String)
 
-        MessageText = CStr(Now.ToString("MM/dd/yyyy HH:mm")) & ": " & MessageText
+        MessageText = Now.ToString("MM/dd/yyyy HH:mm") & ": " & MessageText
         If TextBox5.TextLength > 0 Then
-            TextBox5.AppendText(Chr(13) & Chr(10))
+            TextBox5.AppendText(vbCrLf)
         End If
         TextBox5.AppendText(MessageText)
         TextBox5.Refresh()
